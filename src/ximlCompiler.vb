@@ -49,14 +49,14 @@ Module ximlCompiler
 					sFolder = Mid(args(0), 1, InStrRev(args(0), "\"))
 					sImlName = Mid(args(0), InStrRev(args(0), "\") + 1)
 					' Without a third argument, the template folder is the calling assembly's
-					' folder, including its trailing backslash.
-					sTemplateFolder = Mid(Assembly.GetCallingAssembly.Location, 1, InStrRev(Assembly.GetCallingAssembly.Location, "\"))
+					' folder, including its trailing directory separator.
+					sTemplateFolder = Mid(Assembly.GetCallingAssembly.Location, 1, InStrRev(Assembly.GetCallingAssembly.Location, IO.Path.DirectorySeparatorChar))
 				End If
 
 			Case 2
 				sFolder = args(0)
 				sImlName = args(1)
-				sTemplateFolder = Mid(Assembly.GetCallingAssembly.Location, 1, InStrRev(Assembly.GetCallingAssembly.Location, "\"))
+				sTemplateFolder = Mid(Assembly.GetCallingAssembly.Location, 1, InStrRev(Assembly.GetCallingAssembly.Location, IO.Path.DirectorySeparatorChar))
 				WriteLine("Arg 1: " & args(0))
 				WriteLine("Arg 2: " & args(1))
 			Case 3, 4
