@@ -16,7 +16,7 @@ Module ximlCompiler
 		
 		WriteLine("Arg count: " & args.Length)
 		Select Case args.Length
-			Case 0, 1
+			Case 0, 1, Is > 4
 				If args.Length = 1 Then
 					' Any other single argument is taken as the IML path.
 					bHelp = (args(0) = "-?" Or args(0) = "-h" Or args(0) = "/?" Or args(0) = "/h")
