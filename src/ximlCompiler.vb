@@ -75,7 +75,7 @@ Module ximlCompiler
 		' pause.
 		If args.Length < 4 Then
 			WriteLine()
-			lines = Split(result, Chr(13))
+			lines = Split(result, vbCr)
 			Dim line As String
 			For Each line In lines
 				WriteLine(line)

@@ -9,7 +9,7 @@ Namespace Global.TeldeMex.Net.Authoring
 	' XSLT templates ximl.xsl and varmap.xsl of the template folder.
 	Public Class XimlCompiler
 
-		' Returns a report, its lines separated by Chr(13): the IML path, then each file written,
+		' Returns a report, its lines separated by vbCr: the IML path, then each file written,
 		' or a last line "Compile failed: " and the reason.
 		Public Function CompileXimlFromExe(ByVal sTemplateFolder As String, ByVal sFolder As String, ByVal sImlName As String) As String
 			Dim report As String = ""
@@ -26,10 +26,10 @@ Namespace Global.TeldeMex.Net.Authoring
 					Using output As FileStream = File.Create(sOutPath)
 						xslt.Transform(iml, Nothing, output)
 					End Using
-					report &= Chr(13) & sOutPath
+					report &= vbCr & sOutPath
 				Next
 			Catch ex As Exception
-				report &= Chr(13) & "Compile failed: " & ex.Message
+				report &= vbCr & "Compile failed: " & ex.Message
 			End Try
 			Return report
 		End Function
